@@ -299,7 +299,7 @@ Public Class Form1
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim dttmaj As New DataTable
+        Dim dttmaj As DataTable
         Dim dtrp, dtrs As DataRow
         Dim v_nbr As Integer
         Dim i As Integer
